@@ -1,5 +1,5 @@
 Public Class Form1
-    Friend Filter As New FilterManager
+    Private Filter As New FilterManager
 
     Private Sub Form1_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         Module_SaveLoad.LoadSettings()
