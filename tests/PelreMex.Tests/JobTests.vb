@@ -21,7 +21,7 @@ Public Class JobTests
         Do Until Math.Abs(ReadSlot(slot) - expected) < 0.000001 OrElse clock.ElapsedMilliseconds > 5000
             Threading.Thread.Sleep(5)
         Loop
-        Assert.Equal(expected, ReadSlot(slot), 6)
+        Assert.Equal(expected, ReadSlot(slot), 0.000001)
     End Sub
 
     <Fact>
