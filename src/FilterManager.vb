@@ -84,7 +84,13 @@ Public Class FilterManager
         mCoeffsB1 = {}
         mCoeffsB2 = {}
 
-        ReadCoeffFile()
+        Try
+            ReadCoeffFile()
+        Catch ex As Exception
+            ' An unreadable file is rejected like a missing one.
+            FilterType = FilterTypes.None
+            mFilterInfo = "*** ERROR ***"
+        End Try
 
         Select Case FilterType
 
@@ -166,7 +172,8 @@ Public Class FilterManager
                     End If
 
                 ElseIf l.StartsWith("/*") Then
-                    CommentsFlag = False
+                    ' A comment that also closes on its line leaves the data lines after it read.
+                    CommentsFlag = l.EndsWith("*/")
 
                 ElseIf l.EndsWith("*/") Then
                     CommentsFlag = True

@@ -26,7 +26,7 @@ Public Class JobTests
 
     <Fact>
     Public Sub FirFile_WithCommentsAndDecimalComma_FiltersScaledAndShifted()
-        Dim path As String = CoeffFile("pm_fir.txt", "/* low pass", "   made by hand */", "#define TAPS 3",
+        Dim path As String = CoeffFile("pm_fir.txt", "/* low pass", "   made by hand */", "/* taps */", "#define TAPS 3",
                                        "const double c[] = {", "0,5,  // decimal comma", "", "' a comment", "1.5,", "2", "};")
         WriteSlot(900, 2.5)
         Dim fm As FilterManager = Load(path)
