@@ -86,7 +86,7 @@ Public Class FilterManager
 
         Try
             ReadCoeffFile()
-        Catch ex As Exception
+        Catch
             ' An unreadable file is rejected like a missing one.
             FilterType = FilterTypes.None
             mFilterInfo = "*** ERROR ***"
