@@ -1,6 +1,6 @@
 ' One collection: Module_SaveLoad.LastFilePathAndName is shared state. Each test has slots of its own,
 ' since a FilterManager's timer keeps writing its output slot after the test.
-Public Class JobTests
+Public Class PelreMexTests
 
     Private Shared Function CoeffFile(ByVal name As String, ByVal ParamArray lines As String()) As String
         Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), name)
